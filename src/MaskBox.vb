@@ -241,7 +241,6 @@ Public Class MaskBox
         If btnPesquisa.Parent IsNot Nothing Then
             btnPesquisa.Parent.Controls.Remove(btnPesquisa)
         End If
-        MyBase.Dispose()
     End Sub
 #End Region
 
