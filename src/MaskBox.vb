@@ -464,7 +464,7 @@ Public Class MaskBox
     End Sub
 
     Private Sub MaskBox_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Validated
-        Me.ErrorProvider1.Dispose()
+        Me.ErrorProvider1.Clear()
     End Sub
 
     Public Sub validate()
@@ -472,7 +472,7 @@ Public Class MaskBox
     End Sub
 
     Public Sub end_validate()
-        Me.ErrorProvider1.Dispose()
+        Me.ErrorProvider1.Clear()
     End Sub
 #End Region
 
