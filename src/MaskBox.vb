@@ -13,7 +13,7 @@ Public Class MaskBox
     Private _necessario As Boolean
     Private _negativos As Boolean
     Private _hash As Hash
-    Private _backColor As Color
+    Private _backColor As Color = Color.FromName(DefaultColorName)
 
     Private _ForeColor As Color = Color.Gray
     Private separador As String
