@@ -212,8 +212,11 @@ Public Class MaskBox
             Return _Texto_Marca_Agua
         End Get
         Set(ByVal value As String)
+            Dim vazia As Boolean = (Me.Text = "")
             _Texto_Marca_Agua = value
-            If Not Focus() Then
+            ' The new watermark fills an empty box, or replaces the old one, only while the box
+            ' does not have focus.
+            If Marca_Agua AndAlso vazia AndAlso Not Focused Then
                 MyBase.Text = value
             End If
         End Set
@@ -440,17 +443,17 @@ Public Class MaskBox
 
         Select Case ValueType
             Case Tipo.Codigo_Postal
-                ' Empty text always passes. Accepted forms are 4, 4-3, 5 or 5-4 digits, with
-                ' surrounding spaces allowed.
-                If (MyBase.Text <> "") Then ehErrado = Not System.Text.RegularExpressions.Regex.IsMatch(MyBase.Text, "^\s*(\d{4}|(\d{4}-\d{3})|\d{5}|(\d{5}-\d{4}))\s*$")
+                ' Empty text, or the watermark, always passes. Accepted forms are 4, 4-3, 5 or 5-4
+                ' digits, with surrounding spaces allowed.
+                If (Me.Text <> "") Then ehErrado = Not System.Text.RegularExpressions.Regex.IsMatch(MyBase.Text, "^\s*(\d{4}|(\d{4}-\d{3})|\d{5}|(\d{5}-\d{4}))\s*$")
             Case Tipo.E_Mail
-                If (MyBase.Text <> "") Then ehErrado = Not System.Text.RegularExpressions.Regex.IsMatch(MyBase.Text, "^([\w-]+\.)*?[\w-]+@[\w-]+\.([\w-]+\.)*?[\w]+$")
+                If (Me.Text <> "") Then ehErrado = Not System.Text.RegularExpressions.Regex.IsMatch(MyBase.Text, "^([\w-]+\.)*?[\w-]+@[\w-]+\.([\w-]+\.)*?[\w]+$")
             Case Tipo.Numero
-                If (MyBase.Text <> "") Then ehErrado = Not Me.Testar_Numero(MyBase.Text)
+                If (Me.Text <> "") Then ehErrado = Not Me.Testar_Numero(MyBase.Text)
             Case Tipo.Telefone
-                If (MyBase.Text <> "") Then ehErrado = Not System.Text.RegularExpressions.Regex.IsMatch(MyBase.Text, "^[+]?[0-9]{0,20}$")
+                If (Me.Text <> "") Then ehErrado = Not System.Text.RegularExpressions.Regex.IsMatch(MyBase.Text, "^[+]?[0-9]{0,20}$")
             Case Tipo.URL
-                If (MyBase.Text <> "") Then ehErrado = Not System.Text.RegularExpressions.Regex.IsMatch(MyBase.Text, "^(((ht|f)tp(s?))\://)?(www.|[a-zA-Z0-9].)[a-zA-Z0-9\-\.]+\.[a-zA-Z]{2,6}(\:[0-9]+)*(/($|[a-zA-Z0-9\.\,\;\?\'\\\+&%\$#\=~_\-]+))*$")
+                If (Me.Text <> "") Then ehErrado = Not System.Text.RegularExpressions.Regex.IsMatch(MyBase.Text, "^(((ht|f)tp(s?))\://)?(www.|[a-zA-Z0-9].)[a-zA-Z0-9\-\.]+\.[a-zA-Z]{2,6}(\:[0-9]+)*(/($|[a-zA-Z0-9\.\,\;\?\'\\\+&%\$#\=~_\-]+))*$")
         End Select
 
         If ehErrado Then
@@ -497,8 +500,8 @@ Public Class MaskBox
 
     Private Sub MaskBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
         ' This also catches pasted or assigned text, which KeyPress never sees. A lone "-" passes
-        ' Testar_Numero and is kept.
-        If MyBase.Text.Trim <> "" And _valuetype = Tipo.Numero Then
+        ' Testar_Numero and is kept, and the watermark is left alone.
+        If Me.Text.Trim <> "" And _valuetype = Tipo.Numero Then
             If Not (Testar_Numero(MyBase.Text)) Then
                 MyBase.Text = ""
             End If
@@ -540,7 +543,7 @@ Public Class MaskBox
     End Sub
 
     Private Sub MaskBox_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.LostFocus
-        If (Me.ValueType = Tipo.Numero) AndAlso (MyBase.Text <> "") Then
+        If (Me.ValueType = Tipo.Numero) AndAlso (Me.Text <> "") Then
             Testar_Numero_2(MyBase.Text)
         End If
         MyBase.BackColor = Color.White

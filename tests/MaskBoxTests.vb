@@ -228,6 +228,31 @@ Public Class MaskBoxTests
         Assert.Equal(13, caixa.SelectionLength)
         caixa.Teclar("x")
         Assert.Equal("x", caixa.Text)
+        caixa.Texto_Marca_Agua = "Nome"
+        Assert.Equal("x", caixa.Text)
+        ' Numa caixa que valida o texto, a marca de água não conta como texto.
+        For Each valor In {Tipo.Numero, Tipo.E_Mail}
+            Dim outra = Nova(valor)
+            outra.Marca_Agua = True
+            Assert.True(outra.Sair())
+            Assert.True(outra.Sair(), valor.ToString())
+            Assert.Equal("F4 p/procurar", outra.Lines(0))
+            Assert.Equal("", outra.Erro)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Texto_Marca_Agua_Nao_Tira_O_Foco_Nem_Escreve_Sem_Marca_Agua()
+        Dim caixa = Nova(Tipo.Texto)
+        Dim outra = Nova(Tipo.Texto)
+        form.Show()
+        outra.Focus()
+        caixa.Texto_Marca_Agua = "Nome"
+        Assert.Empty(caixa.Lines)
+        caixa.Marca_Agua = True
+        caixa.Texto_Marca_Agua = "Nome"
+        Assert.Equal("Nome", caixa.Lines(0))
+        Assert.True(outra.Focused)
     End Sub
 #End Region
 
