@@ -501,7 +501,7 @@ Public Class MaskBox
     Private Sub MaskBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
         ' This also catches pasted or assigned text, which KeyPress never sees. A lone "-" passes
         ' Testar_Numero and is kept, and the watermark is left alone.
-        If Me.Text.Trim <> "" And _valuetype = Tipo.Numero Then
+        If _valuetype = Tipo.Numero AndAlso Me.Text.Trim <> "" Then
             If Not (Testar_Numero(MyBase.Text)) Then
                 MyBase.Text = ""
             End If
