@@ -392,7 +392,7 @@ Public Class MaskBox
     ''' This is the same check as Testar_Numero, except that a lone "-" fails. Any failure also
     ''' clears the text.
     ''' </summary>
-    Private Function Testar_Numero_2(ByVal texto As String) As Boolean
+    Private Function Testar_Numero_E_Limpar(ByVal texto As String) As Boolean
         Select Case Numero_Tamanho
             Case Tamanho.T_Int
                 Try
@@ -544,7 +544,7 @@ Public Class MaskBox
 
     Private Sub MaskBox_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.LostFocus
         If (Me.ValueType = Tipo.Numero) AndAlso (Me.Text <> "") Then
-            Testar_Numero_2(MyBase.Text)
+            Testar_Numero_E_Limpar(MyBase.Text)
         End If
         MyBase.BackColor = Color.White
         ' The watermark is written as text and shown in _ForeColor. The Text getter hides it from
