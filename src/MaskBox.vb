@@ -15,7 +15,7 @@ Public Class MaskBox
     Private _hash As Hash
     Private _backColor As Color = Color.FromName(DefaultColorName)
 
-    Private _ForeColor As Color = Color.Gray
+    Private _Cor_Marca_Agua As Color = Color.Gray
     Private separador As String
 
     Private _Texto_Marca_Agua As String = "F4 p/procurar"
@@ -547,11 +547,11 @@ Public Class MaskBox
             Testar_Numero_E_Limpar(MyBase.Text)
         End If
         MyBase.BackColor = Color.White
-        ' The watermark is written as text and shown in _ForeColor. The Text getter hides it from
-        ' readers.
+        ' The watermark is written as text and shown in _Cor_Marca_Agua. The Text getter hides it
+        ' from readers.
         If (Marca_Agua) AndAlso (Me.Text = "") Then
             Me.Text = Texto_Marca_Agua
-            MyBase.ForeColor = _ForeColor
+            MyBase.ForeColor = _Cor_Marca_Agua
         End If
     End Sub
 
