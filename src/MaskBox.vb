@@ -135,8 +135,7 @@ Public Class MaskBox
                     Dim NewBuffer() As Byte = Oalg.ComputeHash(Buffer)
                     ' BitConverter gives uppercase hex pairs joined by hyphens, e.g. bytes
                     ' 0x0A,0xFF give "0A-FF".
-                    Text = BitConverter.ToString(NewBuffer)
-                    Return Text
+                    Return BitConverter.ToString(NewBuffer)
                 Else
                     Return MyBase.Text
                 End If
